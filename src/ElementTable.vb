@@ -1,0 +1,21 @@
+ 
+<Serializable>
+Public Class ElementTable
+    Inherits ElementBase
+    Implements IElementTable
+
+    ''' <summary>
+    ''' GetStyle resolves this default only if a style with this ID exists.
+    ''' </summary>
+    Public Sub New()
+        StyleID = "DefaultTableStyle"
+    End Sub
+
+    ''' <summary>
+    ''' NavigationDiagram decides which children are allowed.
+    ''' </summary>
+    Public Overrides Function CanAdd(Item As IElementBase) As Boolean Implements IElementTable.CanAdd
+        Return NavigationDiagram.CanAdd(Me, Item)
+    End Function
+
+End Class

@@ -1,0 +1,58 @@
+Public Module ElementTableExtensions
+
+    ''' <summary>
+    ''' The column gets no ID; only its style ID is set.
+    ''' </summary>
+    Public Function AddColumn(parentElement As IElementTable, StyleID As String) As ElementTableColumn
+        If parentElement IsNot Nothing Then
+            Dim Item = ElementTableExtensions.CreateColumn(parentElement, StyleID:=StyleID)
+            parentElement.Add(Item)
+            Return Item
+        End If
+        Return Nothing
+    End Function
+
+    Public Function AddRow(parentElement As IElementTable, StyleID As String) As ElementTableRow
+        If parentElement IsNot Nothing Then
+            Dim Item = ElementTableExtensions.CreateRow(parentElement, StyleID:=StyleID)
+            parentElement.Add(Item)
+            Return Item
+        End If
+        Return Nothing
+    End Function
+
+    ''' <summary>
+    ''' Only builds the column; AddColumn is what adds it to a table.
+    ''' </summary>
+    Public Function CreateColumn(parentElement As IElementTable, Optional ID As String = Nothing, Optional StyleID As String = "DefaultRowStyle") As ElementTableColumn
+        Return New ElementTableColumn() With {.ID = ID,
+                                              .StyleID = StyleID}
+    End Function
+
+    Public Function CreateRow(parentElement As IElementTable, Optional ID As String = Nothing, Optional StyleID As String = "DefaultRowStyle") As ElementTableRow
+        Return New ElementTableRow() With {.ID = ID,
+                                           .StyleID = StyleID}
+    End Function
+
+    ''' <summary>
+    ''' Counts only direct children that pass the column test. A null table gives 0, since Nothing
+    ''' converts to 0 for an Integer.
+    ''' </summary>
+    Public Function ColumnCount(table As IElementTable) As Integer
+        If table IsNot Nothing Then
+            Return (From m In table Where TypeTest.IsElementTableColumn(m.GetType)).Count
+        End If
+        Return Nothing
+    End Function
+
+    ''' <summary>
+    ''' Counts only direct children that pass the row test; a null table gives 0.
+    ''' </summary>
+    Public Function RowCount(table As IElementTable) As Integer
+        If table IsNot Nothing Then
+            Return (From m In table Where TypeTest.IsElementTableRow(m.GetType)).Count
+        End If
+        Return Nothing
+    End Function
+
+End Module
