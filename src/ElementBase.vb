@@ -3,7 +3,7 @@
 ''' </summary>
 <Serializable()> Public Class ElementBase
     Implements IElementBase
-    Public Overridable Property ID As String
+    Public Overridable Property ID As String Implements IElementBase.ID
     Public Property StyleID As String Implements IElementBase.StyleID
 
     Public Overridable Function CanAdd(Item As IElementBase) As Boolean Implements IElementBase.CanAdd

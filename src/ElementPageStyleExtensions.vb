@@ -4,22 +4,27 @@ Public Module ElementPageStyleExtensions
     ''' <summary>
     ''' The overloads without a unit return points.
     ''' </summary>
+    <Extension()>
     Public Function ClientAreaWidth(ByVal pageStyle As IElementPageStyle) As Double
         Return ClientAreaWidth(pageStyle, ElementGraphicsUnit.Point)
     End Function
 
+    <Extension()>
     Public Function ClientAreaWidth(ByVal pageStyle As IElementPageStyle, ByVal Unit As ElementGraphicsUnit) As Double
         Return ClientArea(pageStyle, Unit).Width
     End Function
 
+    <Extension()>
     Public Function ClientAreaHeight(ByVal pageStyle As IElementPageStyle) As Double
         Return ClientArea(pageStyle, ElementGraphicsUnit.Point).Height
     End Function
 
+    <Extension()>
     Public Function ClientAreaHeight(ByVal pageStyle As IElementPageStyle, ByVal Unit As ElementGraphicsUnit) As Double
         Return ClientArea(pageStyle, Unit).Height
     End Function
 
+    <Extension()>
     Public Function ClientArea(ByVal pageStyle As IElementPageStyle, ByVal Unit As ElementGraphicsUnit) As ElementSize
         If pageStyle IsNot Nothing Then
             ' The page size is taken in points with orientation applied, and margins are
@@ -44,29 +49,35 @@ Public Module ElementPageStyleExtensions
         End If
     End Function
 
+    <Extension()>
     Public Function LeftMargin(ByVal pageStyle As IElementPageStyle) As Double
         ' Negative margins count as 0.
         Return If(pageStyle.Margin.Left > 0, pageStyle.Margin.Left, 0)
     End Function
 
+    <Extension()>
     Public Function TopMargin(ByVal pageStyle As IElementPageStyle) As Double
         Return If(pageStyle.Margin.Top > 0, pageStyle.Margin.Top, 0) + PageHeaderHeight(pageStyle)
     End Function
 
+    <Extension()>
     Public Function RightMargin(ByVal pageStyle As IElementPageStyle) As Double
         Return If(pageStyle.Margin.Right > 0, pageStyle.Margin.Right, 0)
     End Function
 
+    <Extension()>
     Public Function BottomMargin(ByVal pageStyle As IElementPageStyle) As Double
         Return If(pageStyle.Margin.Bottom > 0, pageStyle.Margin.Bottom, 0) + PageFooterHeight(pageStyle)
     End Function
 
+    <Extension()>
     Public Function PageHeaderHeight(ByVal pageStyle As IElementPageStyle) As Double
         ' A missing header height counts as 0.
         Dim HeaderHeight As Double = If(pageStyle.HeaderHeight, 0)
         Return If(HeaderHeight > 0, HeaderHeight, 0)
     End Function
 
+    <Extension()>
     Public Function PageHeaderDistance(ByVal pageStyle As IElementPageStyle) As Double
         ' TopMargin already includes the header height, so this returns the plain top margin. A
         ' top of 30 with a header of 20 gives 50 - 20 = 30, and a top of 0 or less gives 0.
@@ -74,11 +85,13 @@ Public Module ElementPageStyleExtensions
             TopMargin(pageStyle) - PageHeaderHeight(pageStyle), 0)
     End Function
 
+    <Extension()>
     Public Function PageFooterHeight(ByVal pageStyle As IElementPageStyle) As Double
         Dim FooterHeight As Double = If(pageStyle.FooterHeight, 0)
         Return If(FooterHeight > 0, FooterHeight, 0)
     End Function
 
+    <Extension()>
     Public Function PageFooterDistance(ByVal pageStyle As IElementPageStyle) As Double
         ' This mirrors PageHeaderDistance using the bottom margin and the footer height.
         Return If(PageFooterHeight(pageStyle) < BottomMargin(pageStyle),

@@ -19,7 +19,7 @@ Public Class ElementStyle
         FontSize = 10
     End Sub
 
-    Public Overrides Property ID As String
+    Public Overrides Property ID As String Implements IElementStyle.ID
         Get
             Return MyBase.ID
         End Get
@@ -58,19 +58,19 @@ Public Class ElementStyle
             Using bw As New IO.BinaryWriter(ms)
                 bw.Write(CInt(Anchor))
                 bw.Write(BackgroundColor.ToArgb)
-                bw.Write(LeftMargin(Me))
-                bw.Write(TopMargin(Me))
-                bw.Write(RightMargin(Me))
-                bw.Write(BottomMargin(Me))
-                bw.Write(LeftBorder(Me))
-                bw.Write(TopBorder(Me))
-                bw.Write(RightBorder(Me))
-                bw.Write(BottomBorder(Me))
+                bw.Write(Me.LeftMargin())
+                bw.Write(Me.TopMargin())
+                bw.Write(Me.RightMargin())
+                bw.Write(Me.BottomMargin())
+                bw.Write(Me.LeftBorder())
+                bw.Write(Me.TopBorder())
+                bw.Write(Me.RightBorder())
+                bw.Write(Me.BottomBorder())
                 bw.Write(BorderColor.ToArgb)
-                bw.Write(LeftPadding(Me))
-                bw.Write(TopPadding(Me))
-                bw.Write(RightPadding(Me))
-                bw.Write(BottomPadding(Me))
+                bw.Write(Me.LeftPadding())
+                bw.Write(Me.TopPadding())
+                bw.Write(Me.RightPadding())
+                bw.Write(Me.BottomPadding())
 
                 ' BinaryWriter.Write throws on a null string, so blank and missing names both hash
                 ' as an empty string.
@@ -114,6 +114,7 @@ Public Module ElementStyleExtensions
     ''' or less gives 10, and an empty colour gives Black. FontStyle is always set, with Normal as
     ''' the default.
     ''' </summary>
+    <Extension()>
     Public Sub SetFont(style As IElementStyle,
                        Optional FontName As String = Nothing,
                        Optional FontSize As Double? = Nothing,
@@ -140,6 +141,7 @@ Public Module ElementStyleExtensions
     ''' <summary>
     ''' An anchor whose enum value is 0 or less counts as not defined.
     ''' </summary>
+    <Extension()>
     Public Function IsAnchorDefined(ElementStyle As IElementStyle) As Boolean
         Return ElementStyle.Anchor > 0
     End Function
@@ -151,6 +153,7 @@ Public Module ElementStyleExtensions
     ''' <summary>
     ''' Needs both a border colour and at least one positive side.
     ''' </summary>
+    <Extension()>
     Public Function IsBorderDefined(ElementStyle As IElementStyle) As Boolean
         Return IsBorderThicknessDefined(ElementStyle) AndAlso IsBorderColorDefined(ElementStyle)
     End Function
@@ -159,26 +162,32 @@ Public Module ElementStyleExtensions
     ''' Each side reads as 0 when no border colour is set or the side is zero or negative. A
     ''' thickness without a colour is therefore ignored wherever these helpers are used.
     ''' </summary>
+    <Extension()>
     Public Function LeftBorder(ElementStyle As IElementStyle) As Double
         Return If(Not IsBorderColorDefined(ElementStyle) OrElse ElementStyle.Border.Left <= 0, 0, ElementStyle.Border.Left)
     End Function
 
+    <Extension()>
     Public Function TopBorder(ElementStyle As IElementStyle) As Double
         Return If(Not IsBorderColorDefined(ElementStyle) OrElse ElementStyle.Border.Top <= 0, 0, ElementStyle.Border.Top)
     End Function
 
+    <Extension()>
     Public Function RightBorder(ElementStyle As IElementStyle) As Double
         Return If(Not IsBorderColorDefined(ElementStyle) OrElse ElementStyle.Border.Right <= 0, 0, ElementStyle.Border.Right)
     End Function
 
+    <Extension()>
     Public Function BottomBorder(ElementStyle As IElementStyle) As Double
         Return If(Not IsBorderColorDefined(ElementStyle) OrElse ElementStyle.Border.Bottom <= 0, 0, ElementStyle.Border.Bottom)
     End Function
 
+    <Extension()>
     Public Function IsBorderThicknessDefined(ElementStyle As IElementStyle) As Boolean
         Return LeftBorder(ElementStyle) > 0 OrElse TopBorder(ElementStyle) > 0 OrElse RightBorder(ElementStyle) > 0 OrElse BottomBorder(ElementStyle) > 0
     End Function
 
+    <Extension()>
     Public Function IsBorderColorDefined(ElementStyle As IElementStyle) As Boolean
         Return ElementStyle.BorderColor <> System.Drawing.Color.Empty
     End Function
@@ -187,6 +196,7 @@ Public Module ElementStyleExtensions
 
 #Region "Margin"
 
+    <Extension()>
     Public Function IsMarginDefined(ElementStyle As IElementStyle) As Boolean
         Return IsMarginThicknessDefined(ElementStyle)
     End Function
@@ -194,22 +204,27 @@ Public Module ElementStyleExtensions
     ''' <summary>
     ''' Negative margins read as 0; the same rule holds for the other sides and for padding.
     ''' </summary>
+    <Extension()>
     Public Function LeftMargin(ElementStyle As IElementStyle) As Double
         Return If(ElementStyle.Margin.Left > 0, ElementStyle.Margin.Left, 0)
     End Function
 
+    <Extension()>
     Public Function TopMargin(ElementStyle As IElementStyle) As Double
         Return If(ElementStyle.Margin.Top > 0, ElementStyle.Margin.Top, 0)
     End Function
 
+    <Extension()>
     Public Function RightMargin(ElementStyle As IElementStyle) As Double
         Return If(ElementStyle.Margin.Right > 0, ElementStyle.Margin.Right, 0)
     End Function
 
+    <Extension()>
     Public Function BottomMargin(ElementStyle As IElementStyle) As Double
         Return If(ElementStyle.Margin.Bottom > 0, ElementStyle.Margin.Bottom, 0)
     End Function
 
+    <Extension()>
     Public Function IsMarginThicknessDefined(ElementStyle As IElementStyle) As Boolean
         Return LeftMargin(ElementStyle) > 0 OrElse TopMargin(ElementStyle) > 0 OrElse RightMargin(ElementStyle) > 0 OrElse BottomMargin(ElementStyle) > 0
     End Function
@@ -218,18 +233,22 @@ Public Module ElementStyleExtensions
 
 #Region "Padding"
 
+    <Extension()>
     Public Function IsPaddingDefined(ElementStyle As IElementStyle) As Boolean
         Return IsPaddingThicknessDefined(ElementStyle)
     End Function
 
+    <Extension()>
     Public Function LeftPadding(ElementStyle As IElementStyle) As Double
         Return If(ElementStyle.Padding.Left > 0, ElementStyle.Padding.Left, 0)
     End Function
 
+    <Extension()>
     Public Function TopPadding(ElementStyle As IElementStyle) As Double
         Return If(ElementStyle.Padding.Top > 0, ElementStyle.Padding.Top, 0)
     End Function
 
+    <Extension()>
     Public Function RightPadding(ElementStyle As IElementStyle) As Double
         Return If(ElementStyle.Padding.Right > 0, ElementStyle.Padding.Right, 0)
     End Function
@@ -239,6 +258,7 @@ Public Module ElementStyleExtensions
     ''' the rest counts as padding, floored at 0. With Padding.Bottom 6 and LineSpacing 4 this gives
     ''' 2. With no LineSpacing the whole 6 becomes line spacing, and this gives 0.
     ''' </summary>
+    <Extension()>
     Public Function BottomPadding(ElementStyle As IElementStyle) As Double
         Dim PaddingBottom As Double = If(ElementStyle.Padding.Bottom > 0, ElementStyle.Padding.Bottom, 0)
         Dim LineSpacing As Double = ActualLineSpacing(ElementStyle)
@@ -246,6 +266,7 @@ Public Module ElementStyleExtensions
         Return PaddingBottom - LineSpacing
     End Function
 
+    <Extension()>
     Public Function IsPaddingThicknessDefined(ElementStyle As IElementStyle) As Boolean
         Return LeftPadding(ElementStyle) > 0 OrElse TopPadding(ElementStyle) > 0 OrElse RightPadding(ElementStyle) > 0 OrElse BottomPadding(ElementStyle) > 0
     End Function
@@ -257,6 +278,7 @@ Public Module ElementStyleExtensions
     ''' <summary>
     ''' Needs both a non-blank name and a positive size.
     ''' </summary>
+    <Extension()>
     Public Function IsFontDefined(ElementStyle As IElementStyle) As Boolean
         Return Not String.IsNullOrWhiteSpace(ElementStyle.FontName) AndAlso If(ElementStyle.FontSize, 0) > 0
     End Function
@@ -264,6 +286,7 @@ Public Module ElementStyleExtensions
     ''' <summary>
     ''' An unset or non-positive LineSpacing falls back to a positive bottom padding, otherwise 0.
     ''' </summary>
+    <Extension()>
     Private Function ActualLineSpacing(ElementStyle As IElementStyle) As Double
         Dim BottomPadding As Double = If(ElementStyle.Padding.Bottom > 0, ElementStyle.Padding.Bottom, 0)
         Dim LineSpacing As Double = If(If(ElementStyle.LineSpacing, 0) > 0, ElementStyle.LineSpacing.Value, 0)
@@ -277,6 +300,7 @@ Public Module ElementStyleExtensions
     ''' Line spacing as a fraction of the font size. A missing or non-positive size is replaced by
     ''' 10, so the division never hits zero. For example, LineSpacing 5 at size 10 gives 0.5.
     ''' </summary>
+    <Extension()>
     Friend Function LineSpacingPercentage(ElementStyle As IElementStyle) As Double
         Dim FontSize As Double = If(If(ElementStyle.FontSize, 0) > 0, ElementStyle.FontSize.Value, 10)
         Dim LineSpacing As Double = ActualLineSpacing(ElementStyle)

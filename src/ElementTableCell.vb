@@ -31,6 +31,7 @@ Public Module ElementTableCellExtensions
     ''' Returns Nothing for a null cell; otherwise returns the new paragraph with the given style
     ''' and text.
     ''' </summary>
+    <Extension()>
     Public Function AddParagraph(element As IElementTableCell, StyleID As String, Optional InnerText As String = Nothing) As ElementParagraph
         If element IsNot Nothing Then
             Dim Item As New ElementParagraph() With {.StyleID = StyleID,
@@ -44,10 +45,12 @@ Public Module ElementTableCellExtensions
     ''' <summary>
     ''' A paragraph whose text is a single tab character.
     ''' </summary>
+    <Extension()>
     Public Function AddTab(element As IElementTableCell, StyleID As String) As ElementParagraph
         Return AddParagraph(element, StyleID, System.Convert.ToString(vbTab))
     End Function
 
+    <Extension()>
     Public Function AddNewLine(element As IElementTableCell, StyleID As String) As ElementParagraph
         Return AddParagraph(element, StyleID, Environment.NewLine)
     End Function
@@ -55,6 +58,7 @@ Public Module ElementTableCellExtensions
     ''' <summary>
     ''' A null value counts as False.
     ''' </summary>
+    <Extension()>
     Public Function AddRadioButton(element As IElementTableCell, StyleID As String, value As Boolean?) As ElementParagraph
         Return AddParagraph(element, StyleID, If(If(value, False), ChrW(164), ChrW(161)))
     End Function
@@ -62,6 +66,7 @@ Public Module ElementTableCellExtensions
     ''' <summary>
     ''' A null value counts as False.
     ''' </summary>
+    <Extension()>
     Public Function AddCheckBox(element As IElementTableCell, StyleID As String, value As Boolean?) As ElementParagraph
         Return AddParagraph(element, StyleID, If(If(value, False), ChrW(254), ChrW(168)))
     End Function

@@ -3,6 +3,7 @@ Public Module ElementTableExtensions
     ''' <summary>
     ''' The column gets no ID; only its style ID is set.
     ''' </summary>
+    <Extension()>
     Public Function AddColumn(parentElement As IElementTable, StyleID As String) As ElementTableColumn
         If parentElement IsNot Nothing Then
             Dim Item = ElementTableExtensions.CreateColumn(parentElement, StyleID:=StyleID)
@@ -12,6 +13,7 @@ Public Module ElementTableExtensions
         Return Nothing
     End Function
 
+    <Extension()>
     Public Function AddRow(parentElement As IElementTable, StyleID As String) As ElementTableRow
         If parentElement IsNot Nothing Then
             Dim Item = ElementTableExtensions.CreateRow(parentElement, StyleID:=StyleID)
@@ -24,11 +26,13 @@ Public Module ElementTableExtensions
     ''' <summary>
     ''' Only builds the column; AddColumn is what adds it to a table.
     ''' </summary>
+    <Extension()>
     Public Function CreateColumn(parentElement As IElementTable, Optional ID As String = Nothing, Optional StyleID As String = "DefaultRowStyle") As ElementTableColumn
         Return New ElementTableColumn() With {.ID = ID,
                                               .StyleID = StyleID}
     End Function
 
+    <Extension()>
     Public Function CreateRow(parentElement As IElementTable, Optional ID As String = Nothing, Optional StyleID As String = "DefaultRowStyle") As ElementTableRow
         Return New ElementTableRow() With {.ID = ID,
                                            .StyleID = StyleID}
@@ -38,6 +42,7 @@ Public Module ElementTableExtensions
     ''' Counts only direct children that pass the column test. A null table gives 0, since Nothing
     ''' converts to 0 for an Integer.
     ''' </summary>
+    <Extension()>
     Public Function ColumnCount(table As IElementTable) As Integer
         If table IsNot Nothing Then
             Return (From m In table Where TypeTest.IsElementTableColumn(m.GetType)).Count
@@ -48,6 +53,7 @@ Public Module ElementTableExtensions
     ''' <summary>
     ''' Counts only direct children that pass the row test; a null table gives 0.
     ''' </summary>
+    <Extension()>
     Public Function RowCount(table As IElementTable) As Integer
         If table IsNot Nothing Then
             Return (From m In table Where TypeTest.IsElementTableRow(m.GetType)).Count

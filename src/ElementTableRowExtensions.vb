@@ -4,6 +4,7 @@ Public Module ElementTableRowExtensions
     ''' Returns Nothing without creating a cell when Row is Nothing. Otherwise the new cell is
     ''' added to Row and returned.
     ''' </summary>
+    <Extension()>
     Public Function AddCell(ByVal Row As IElementTableRow,
                             ByVal StyleID As String,
                             Optional ByVal InnerText As String = Nothing,
@@ -26,6 +27,7 @@ Public Module ElementTableRowExtensions
     ''' Creates the cell without adding it to parentElement. Blank text gives a cell with no
     ''' paragraph.
     ''' </summary>
+    <Extension()>
     Public Function CreateCell(ByVal parentElement As IElementTableRow,
                                Optional ByVal ID As String = Nothing,
                                Optional ByVal InnerText As String = Nothing,
@@ -48,6 +50,7 @@ Public Module ElementTableRowExtensions
     ''' Sums column spans of the cell children only. For example, spans Nothing, 2 and 3 give 1
     ''' + 2 + 3 = 6. A Nothing row gives 0.
     ''' </summary>
+    <Extension()>
     Public Function CellSpanCount(ByVal row As IElementTableRow) As Integer
         If row IsNot Nothing Then
             Return row.
@@ -62,6 +65,7 @@ Public Module ElementTableRowExtensions
     ''' <summary>
     ''' Counts cells regardless of span, so spans of 2 and 3 still give 2.
     ''' </summary>
+    <Extension()>
     Public Function CellCount(ByVal row As IElementTableRow) As Integer
         If row IsNot Nothing Then
             Return row.Where(Function(e) TypeTest.IsElementTableCell(e.GetType)).Count

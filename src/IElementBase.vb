@@ -4,6 +4,7 @@
 Public Interface IElementBase
     Inherits IEnumerable(Of IElementBase)
 
+    Property ID As String
     Property StyleID As String
 
     Function CanAdd(Item As IElementBase) As Boolean

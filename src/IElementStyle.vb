@@ -4,6 +4,8 @@ Imports System.Drawing
 ''' Implementing types count as styles, so TypeTest.IsElement returns False for them.
 ''' </summary>
 Public Interface IElementStyle
+    Property ID As String
+
     Property Anchor As ElementAnchor
 
     Property BackgroundColor As Color

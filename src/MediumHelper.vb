@@ -105,8 +105,8 @@ Public NotInheritable Class MediumHelper
                 ddl.WriteDocument(New MigraDocFlowDocumentConverter(document))
 
             Case FlowDocumentMimeType.PDF
-                ' True requests Unicode text encoding in the PDF.
-                Dim pdfrenderer = New PdfDocumentRenderer(True, PdfFontEmbedding.Default)
+                ' The renderer always writes Unicode text into the PDF.
+                Dim pdfrenderer = New PdfDocumentRenderer()
                 pdfrenderer.Document = New MigraDocFlowDocumentConverter(document)
                 pdfrenderer.RenderDocument()
 

@@ -205,15 +205,14 @@ Public Class MigraDocElementStyleConverter
         ' such as 0.999 counts as 1.0.
         Select Case Math.Round(LineSpacingPercentage, 2)
             Case 1.0R
-                ' The explicit spacing is reset to an empty unit so that only the named rule
-                ' decides the spacing.
-                MigraDocStyle.ParagraphFormat.LineSpacing = New MigraDoc.DocumentObjectModel.Unit()
+                ' The explicit spacing is reset so that only the named rule decides the spacing.
+                MigraDocStyle.ParagraphFormat.Values.LineSpacing = Nothing
                 MigraDocStyle.ParagraphFormat.LineSpacingRule = MigraDoc.DocumentObjectModel.LineSpacingRule.Double
             Case 0.5R
-                MigraDocStyle.ParagraphFormat.LineSpacing = New MigraDoc.DocumentObjectModel.Unit()
+                MigraDocStyle.ParagraphFormat.Values.LineSpacing = Nothing
                 MigraDocStyle.ParagraphFormat.LineSpacingRule = MigraDoc.DocumentObjectModel.LineSpacingRule.OnePtFive
             Case 0.0R
-                MigraDocStyle.ParagraphFormat.LineSpacing = New MigraDoc.DocumentObjectModel.Unit()
+                MigraDocStyle.ParagraphFormat.Values.LineSpacing = Nothing
                 MigraDocStyle.ParagraphFormat.LineSpacingRule = MigraDoc.DocumentObjectModel.LineSpacingRule.Single
             Case Else
                 ' Other values give a minimum height of font size times (1 + percentage). For

@@ -18,6 +18,15 @@ Public Class MigraDocFlowDocumentConverter
 
 
 #Region "Constructors"
+	''' <summary>
+	''' PDFsharp's core build cannot reach the machine's fonts, so every render falls back on the
+	''' fonts the package ships, unless the caller has set a font resolver.
+	''' </summary>
+	Shared Sub New()
+		If (GlobalFontSettings.FontResolver Is Nothing AndAlso GlobalFontSettings.FallbackFontResolver Is Nothing) Then
+			GlobalFontSettings.FallbackFontResolver = New PdfSharp.Snippets.Font.FailsafeFontResolver()
+		End If
+	End Sub
 	Public Sub New()
 
 	End Sub
@@ -135,7 +144,7 @@ Public Class MigraDocFlowDocumentConverter
 		Dim page As PageSetup = parent.DefaultPageSetup.Clone() ' Default
 		page.PageFormat = PageStyle.PaperKind.ToMigraDocPageFormat
 
-		Dim size As ElementSize = PageStyle.PaperKind.GetPageSize(ElementGraphicsUnit.Point)
+		Dim size As ElementSize = PageStyle.PaperKind.GetPageSize(ElementGraphicsUnit.Point, PageStyle.Landscape)
 		page.PageWidth = New Unit(size.Width)
 		page.PageHeight = New Unit(size.Height)
 
@@ -248,9 +257,9 @@ Public Class MigraDocFlowDocumentConverter
 		If (String.IsNullOrWhiteSpace(source.ID)) Then Return
 
 		Dim method As MethodInfo = GetMethod(parent,
-											 "AddBookmark", 1)
+											 "AddBookmark", 2)
 
-		If (method IsNot Nothing) Then method.Invoke(parent, {source.ID})
+		If (method IsNot Nothing) Then method.Invoke(parent, {source.ID, True})
 	End Sub
 	Private Sub AddElementTableCell(ByVal parent As DocumentObject,
 									ByVal source As IElementBase,
@@ -334,10 +343,10 @@ Public Class MigraDocFlowDocumentConverter
 							 ByVal styles As List(Of IElementStyle))
 		Dim method As MethodInfo = GetMethod(parent, "AddImage", 1)
 		If (method IsNot Nothing) Then
-			' The image is created with an empty file name. Its content is supplied as the
-			' base64 text of the raw data.
+			' The image is created with an empty file name. Its content is then supplied as its
+			' name, the base64 text of the raw data behind "base64:".
 			Dim element As Image = CType(method.Invoke(parent, {String.Empty}), Image)
-			element.Contents = Convert.ToBase64String(CType(source, IElementImagePage).RawData)
+			element.Name = "base64:" & Convert.ToBase64String(CType(source, IElementImagePage).RawData)
 			element.LockAspectRatio = True
 
 			CopyImagePageValuesFrom(element, source, styles)
@@ -639,7 +648,8 @@ Public Class MigraDocFlowDocumentConverter
 		If (footerPrimary.Any()) Then footerPrimary.ForEach(Sub(e As IElementBase) Add(Section.Footers.Primary, e, styles))
 
 		Dim content As List(Of IElementBase) = Me.FlowDocument.GetContentElements()
-		If (content.Any()) Then content.ForEach(Sub(e As IElementBase) Add(Section, e, styles))
+		' A page style in the content opens a new section, so each element goes to the last one.
+		If (content.Any()) Then content.ForEach(Sub(e As IElementBase) Add(MigraDocDocument.LastSection, e, styles))
 
 	End Sub
 #End Region

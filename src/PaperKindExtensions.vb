@@ -262,6 +262,7 @@ Public Module PaperKindExtensions
     ''' Points are 1/72 inch, the default user unit of PDF. For A4 this overload gives 595.28 by
     ''' 841.89.
     ''' </summary>
+    <Extension()>
     Public Function GetPageSize(PaperKind As ElementPaperKind) As ElementSize
         Return GetPageSize(PaperKind, ElementGraphicsUnit.Point)
     End Function
@@ -299,6 +300,7 @@ Public Module PaperKindExtensions
         Return ReturnValue
     End Function
 
+    <Extension()>
     Public Function GetPageSize(PaperKind As ElementPaperKind, Unit As ElementGraphicsUnit) As ElementSize
         ' The cast maps by numeric value. ElementPaperKind members must keep the same values as
         ' PaperKind, or this returns the size of another kind or throws NotSupportedException.
@@ -315,6 +317,7 @@ Public Module PaperKindExtensions
     ''' <summary>
     ''' Landscape only swaps the two sides. It does not look at which side is already longer.
     ''' </summary>
+    <Extension()>
     Public Function GetPageSize(PaperKind As ElementPaperKind, Unit As ElementGraphicsUnit, Landscape As Boolean) As ElementSize
         Dim ReturnValue As ElementSize
         Dim PageSize As ElementSize = GetPageSize(PaperKind, Unit)

@@ -1,0 +1,4 @@
+Public Interface IElementPageBreak
+    Inherits IElementBase
+
+End Interface

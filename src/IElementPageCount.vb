@@ -1,0 +1,4 @@
+Public Interface IElementPageCount
+    Inherits IElementBase
+
+End Interface

@@ -1,0 +1,4 @@
+Public Interface IElementPageNumber
+    Inherits IElementBase
+
+End Interface

@@ -1,0 +1,4 @@
+Public Interface IElementTable
+    Inherits IElementBase
+
+End Interface

@@ -1,0 +1,4 @@
+Public Interface IElementTableColumn
+    Inherits IElementBase
+
+End Interface

@@ -1,0 +1,4 @@
+Public Interface IElementTableRow
+    Inherits IElementBase
+
+End Interface
