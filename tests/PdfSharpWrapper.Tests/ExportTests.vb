@@ -101,6 +101,7 @@ Public Class ExportTests
             pdf.CopyTo(output)
         End Using
         Dim text = Process.Start(New ProcessStartInfo("pdftotext", file & " -") With {.UseShellExecute = False, .RedirectStandardOutput = True}).StandardOutput.ReadToEnd
+        IO.File.Delete(file)
         For Each expected In {"Report", "Introduction", "Spanning cell", "Outer cell", "Nested 2", "Page 1 of 3"}
             Assert.Contains(expected, text)
         Next
