@@ -233,7 +233,7 @@ Public Class MigraDocFlowDocumentConverter
 
 		' The children are copied into a list first. The elements are then converted in order,
 		' one by one.
-		Dim enumerator = CType(source.GetEnumerator(), IEnumerable(Of IElementBase))
+		Dim enumerator = CType(source, IEnumerable(Of IElementBase))
 		AddElements(parent, enumerator.ToList(), styles)
 	End Sub
 	Private Sub AddElements(ByVal parent As DocumentObject,

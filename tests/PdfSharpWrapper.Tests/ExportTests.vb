@@ -63,9 +63,30 @@ Public Class ExportTests
         Return PdfSharp.Pdf.IO.PdfReader.Open(pdf, PdfSharp.Pdf.IO.PdfDocumentOpenMode.Import).PageCount
     End Function
 
+    ''' <summary>
+    ''' A caller's own element that enumerates its children straight from a list.
+    ''' </summary>
+    Private Class ListParagraph
+        Inherits List(Of IElementBase)
+        Implements IElementParagraph
+        Public Property InnerText As String Implements IElementParagraph.InnerText
+        Public Property ID As String Implements IElementBase.ID
+        Public Property StyleID As String Implements IElementBase.StyleID
+        Public Function CanAdd(Item As IElementBase) As Boolean Implements IElementBase.CanAdd
+            Return False
+        End Function
+        Private Function AddItems(ParamArray Items() As IElementBase) As Boolean Implements IElementBase.Add
+            Return False
+        End Function
+        Private Sub ClearItems() Implements IElementBase.Clear
+        End Sub
+    End Class
+
     <Fact>
     Public Sub SaveAsDdlWritesStylesSectionsTableAndBookmark()
-        Dim ddl = SaveAsText(CreateDocument(), FlowDocumentMimeType.MigraDocDDL)
+        Dim doc = CreateDocument()
+        doc.Add(New ListParagraph With {.InnerText = "Own paragraph"})
+        Dim ddl = SaveAsText(doc, FlowDocumentMimeType.MigraDocDDL)
         Assert.Contains("Name = ""Times""", ddl)
         Assert.Contains("Bold = true", ddl)
         ' A style with no font colour leaves the colour unset instead of making the text transparent.
@@ -75,6 +96,7 @@ Public Class ExportTests
         Assert.Contains("\field(Bookmark)[Name = ""intro""]Introduction", ddl)
         Assert.Contains("\field(Page)", ddl)
         Assert.Contains("\field(NumPages)", ddl)
+        Assert.Contains("Own paragraph", ddl)
         Assert.Contains("MergeRight = 1", ddl)
         Assert.Contains("VerticalAlignment = Bottom", ddl)
         Assert.Contains("Left = Center", ddl)
