@@ -148,7 +148,7 @@ Public Module PaperKindExtensions
             Case PaperKind.A3Transverse 'A3 transverse paper (297 mm by 420 mm).
                 Return New ElementSize(1169.2913818359375, 1653.5433349609375)
             Case PaperKind.A3ExtraTransverse 'A3 extra transverse paper (322 mm by 445 mm).
-                Return New ElementSize(1307.086669921875, 1751.968505859375)
+                Return New ElementSize(1267.716552734375, 1751.968505859375)
             Case PaperKind.JapaneseDoublePostcard 'Japanese double postcard (200 mm by 148 mm).
                 Return New ElementSize(787.4015502929688, 582.6771850585938)
             Case PaperKind.A6 'A6 paper (105 mm by 148 mm).

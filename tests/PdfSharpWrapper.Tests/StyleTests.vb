@@ -30,6 +30,7 @@ Public Class StyleTests
     <Fact>
     Public Sub PaperKindsWithoutASizeOrUnitThrow()
         Assert.Equal(New ElementSize(1224, 792), ElementPaperKind.Ledger.GetPageSize())
+        Assert.Equal(CType(Printing.PaperKind.A3Extra, ElementPaperKind).GetPageSize(), CType(Printing.PaperKind.A3ExtraTransverse, ElementPaperKind).GetPageSize())
         Assert.Throws(Of NotSupportedException)(Function() ElementPaperKind.None.GetPageSize())
         Assert.Throws(Of NotSupportedException)(Function() PaperKindExtensions.ConvertToUnits(1, ElementGraphicsUnit.World))
     End Sub
