@@ -27,7 +27,7 @@ Public Module ElementTableExtensions
     ''' Only builds the column; AddColumn is what adds it to a table.
     ''' </summary>
     <Extension()>
-    Public Function CreateColumn(parentElement As IElementTable, Optional ID As String = Nothing, Optional StyleID As String = "DefaultRowStyle") As ElementTableColumn
+    Public Function CreateColumn(parentElement As IElementTable, Optional ID As String = Nothing, Optional StyleID As String = "DefaultColumnStyle") As ElementTableColumn
         Return New ElementTableColumn() With {.ID = ID,
                                               .StyleID = StyleID}
     End Function
