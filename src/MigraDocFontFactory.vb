@@ -18,6 +18,7 @@ Public NotInheritable Class MigraDocFontFactory
         ' System.Drawing.FontStyle bit for bit.
         Dim sysFont As New System.Drawing.Font(FontName, CSng(If(SizeInPoints, 10)), CType(FontStyle, System.Drawing.FontStyle))
         Dim mdFont As Font = sysFont.ToMigraDocFont
+        sysFont.Dispose()
 
         Return mdFont
 
@@ -30,6 +31,7 @@ Public NotInheritable Class MigraDocFontFactory
         Dim sysFontColor As System.Drawing.Color = System.Drawing.Color.FromArgb(FontColor.ToArgb)
 
         Dim mdFont As Font = sysFont.ToMigraDocFont(sysFontColor)
+        sysFont.Dispose()
 
         Return mdFont
 
