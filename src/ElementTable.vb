@@ -8,7 +8,7 @@ Public Class ElementTable
     ''' GetStyle resolves this default only if a style with this ID exists.
     ''' </summary>
     Public Sub New()
-        StyleID = "DefaultTableStyle"
+        StyleID = StyleIdentifier.DefaultTableStyleID
     End Sub
 
     ''' <summary>

@@ -7,7 +7,7 @@ Public Class ElementTableCell
     ''' GetStyle resolves this default only if a style with this ID exists.
     ''' </summary>
     Public Sub New()
-        StyleID = "DefaultCellStyle"
+        StyleID = StyleIdentifier.DefaultCellStyleID
     End Sub
 
     ''' <summary>

@@ -8,7 +8,7 @@ Public Class ElementTableColumn
     ''' GetStyle resolves this default only if a style with this ID exists.
     ''' </summary>
     Public Sub New()
-        StyleID = "DefaultColumnStyle"
+        StyleID = StyleIdentifier.DefaultColumnStyleID
     End Sub
 
     ''' <summary>

@@ -27,13 +27,13 @@ Public Module ElementTableExtensions
     ''' Only builds the column; AddColumn is what adds it to a table.
     ''' </summary>
     <Extension()>
-    Public Function CreateColumn(parentElement As IElementTable, Optional ID As String = Nothing, Optional StyleID As String = "DefaultColumnStyle") As ElementTableColumn
+    Public Function CreateColumn(parentElement As IElementTable, Optional ID As String = Nothing, Optional StyleID As String = StyleIdentifier.DefaultColumnStyleID) As ElementTableColumn
         Return New ElementTableColumn() With {.ID = ID,
                                               .StyleID = StyleID}
     End Function
 
     <Extension()>
-    Public Function CreateRow(parentElement As IElementTable, Optional ID As String = Nothing, Optional StyleID As String = "DefaultRowStyle") As ElementTableRow
+    Public Function CreateRow(parentElement As IElementTable, Optional ID As String = Nothing, Optional StyleID As String = StyleIdentifier.DefaultRowStyleID) As ElementTableRow
         Return New ElementTableRow() With {.ID = ID,
                                            .StyleID = StyleID}
     End Function

@@ -8,7 +8,7 @@ Public Class ElementTableRow
     ''' GetStyle resolves this default only if a style with this ID exists.
     ''' </summary>
     Public Sub New()
-        StyleID = "DefaultRowStyle"
+        StyleID = StyleIdentifier.DefaultRowStyleID
     End Sub
 
     ''' <summary>

@@ -31,7 +31,7 @@ Public Module ElementTableRowExtensions
     Public Function CreateCell(ByVal parentElement As IElementTableRow,
                                Optional ByVal ID As String = Nothing,
                                Optional ByVal InnerText As String = Nothing,
-                               Optional ByVal StyleID As String = "DefaultCellStyle") As IElementTableCell
+                               Optional ByVal StyleID As String = StyleIdentifier.DefaultCellStyleID) As IElementTableCell
 
         Dim cell = New ElementTableCell() With {
                 .ID = ID,

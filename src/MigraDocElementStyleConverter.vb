@@ -274,7 +274,7 @@ Public Class MigraDocElementStyleConverter
         ' An existing MigraDoc style is reused. Otherwise a new one is created, named after
         ' the element style's ID and based on "Normal". Values are copied again on every
         ' conversion, so later changes to the element style are applied.
-        c.MigraDocStyle = If(c.MigraDocStyle, New MigraDoc.DocumentObjectModel.Style(c.ElementStyle.ID, "Normal"))
+        c.MigraDocStyle = If(c.MigraDocStyle, New MigraDoc.DocumentObjectModel.Style(c.ElementStyle.ID, StyleIdentifier.DefaultID))
         c.CopyValuesFrom(c.ElementStyle)
         Return c.MigraDocStyle
     End Operator

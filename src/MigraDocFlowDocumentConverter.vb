@@ -187,7 +187,7 @@ Public Class MigraDocFlowDocumentConverter
 
 		' The new style is based on "Normal". The converter object is created only for what
 		' its constructor does; it is not kept.
-		Dim factoryStyle As New MigraDocElementStyleConverter(parent.AddStyle(style.ID, "Normal"), style)
+		Dim factoryStyle As New MigraDocElementStyleConverter(parent.AddStyle(style.ID, StyleIdentifier.DefaultID), style)
 		Return True
 	End Function
 
