@@ -233,8 +233,8 @@ Public Class MigraDocFlowDocumentConverter
 
 		' The children are copied into a list first. The elements are then converted in order,
 		' one by one.
-		Dim enumerator = CType(source, IEnumerable(Of IElementBase))
-		AddElements(parent, enumerator.ToList(), styles)
+		Dim children = CType(source, IEnumerable(Of IElementBase))
+		AddElements(parent, children.ToList(), styles)
 	End Sub
 	Private Sub AddElements(ByVal parent As DocumentObject,
 							ByVal elements As List(Of IElementBase),
@@ -393,10 +393,10 @@ Public Class MigraDocFlowDocumentConverter
 	Private Sub AddPageField(ByVal parent As DocumentObject,
 							 ByVal source As IElementBase,
 							 ByVal styles As List(Of IElementStyle))
-		Dim element As Fields.PageField = Invoke(Of Fields.PageField)(parent,
-																	  "AddPageField",
-																	  source,
-																	  styles)
+		Invoke(Of Fields.PageField)(parent,
+									"AddPageField",
+									source,
+									styles)
 	End Sub
 	Private Sub AddElementPageCount(ByVal parent As DocumentObject,
 									ByVal source As IElementBase,
@@ -406,10 +406,10 @@ Public Class MigraDocFlowDocumentConverter
 	Private Sub AddNumPagesField(ByVal parent As DocumentObject,
 								 ByVal source As IElementBase,
 								 ByVal styles As List(Of IElementStyle))
-		Dim element As Fields.NumPagesField = Invoke(Of Fields.NumPagesField)(parent,
-																			  "AddNumPagesField",
-																			  source,
-																			  styles)
+		Invoke(Of Fields.NumPagesField)(parent,
+										"AddNumPagesField",
+										source,
+										styles)
 	End Sub
 
 	Private Sub AddElementCurrentDate(ByVal parent As DocumentObject,
@@ -430,11 +430,11 @@ Public Class MigraDocFlowDocumentConverter
 
 		' The date is fixed text taken at conversion time, not a field that updates. It goes
 		' through the same paragraph path as any other text.
-		Dim tmp As New ElementParagraph() With {
+		Dim paragraph As New ElementParagraph() With {
 			.StyleID = source.StyleID,
 			.InnerText = formattedDate
 		}
-		AddElementParagraph(parent, tmp, styles)
+		AddElementParagraph(parent, paragraph, styles)
 	End Sub
 	Private Sub AddElementParagraph(ByVal parent As DocumentObject,
 								    ByVal source As IElementBase,
@@ -604,7 +604,7 @@ Public Class MigraDocFlowDocumentConverter
 
 #Region "Conversion: Direct Addressing"
 	Public Shared Widening Operator CType(ByVal source As MigraDocFlowDocumentConverter) As Document
-		Return If(source Is Nothing, Nothing, CType(source.MigraDocDocument, Document))
+		Return If(source Is Nothing, Nothing, source.MigraDocDocument)
 	End Operator
 #End Region
 
@@ -626,20 +626,20 @@ Public Class MigraDocFlowDocumentConverter
 			AddElementStyle(Me.MigraDocDocument, style)
 		Next
 
-		Dim headerPrimaryHeaderFooter As List(Of IElementBase) = Me.FlowDocument.GetHeaderElements(True)
-		If (headerPrimaryHeaderFooter.Any()) Then
+		Dim firstPageHeader As List(Of IElementBase) = Me.FlowDocument.GetHeaderElements(True)
+		If (firstPageHeader.Any()) Then
 			' Either a first-page header or a first-page footer turns on separate first-page
 			' headers and footers for the section.
 			MigraDocDocument.LastSection.PageSetup.DifferentFirstPageHeaderFooter = True
 
-			headerPrimaryHeaderFooter.ForEach(Sub(e As IElementBase) Add(Section.Headers.FirstPage, e, styles))
+			firstPageHeader.ForEach(Sub(e As IElementBase) Add(Section.Headers.FirstPage, e, styles))
 		End If
 
-		Dim footerPrimaryHeaderFooter As List(Of IElementBase) = Me.FlowDocument.GetFooterElements(True)
-		If (footerPrimaryHeaderFooter.Any()) Then
+		Dim firstPageFooter As List(Of IElementBase) = Me.FlowDocument.GetFooterElements(True)
+		If (firstPageFooter.Any()) Then
 			MigraDocDocument.LastSection.PageSetup.DifferentFirstPageHeaderFooter = True
 
-			footerPrimaryHeaderFooter.ForEach(Sub(e As IElementBase) Add(Section.Footers.FirstPage, e, styles))
+			firstPageFooter.ForEach(Sub(e As IElementBase) Add(Section.Footers.FirstPage, e, styles))
 		End If
 
 		Dim headerPrimary As List(Of IElementBase) = Me.FlowDocument.GetHeaderElements(False)
