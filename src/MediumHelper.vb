@@ -33,9 +33,9 @@ Public NotInheritable Class MediumHelper
         ' Returns Nothing when no installed printer reports itself as the default, including
         ' when none are installed.
         For Each item As String In System.Drawing.Printing.PrinterSettings.InstalledPrinters
-            Dim tmp = GetPrinterSettings(item)
-            If tmp.IsDefaultPrinter Then
-                Return tmp
+            Dim settings = GetPrinterSettings(item)
+            If settings.IsDefaultPrinter Then
+                Return settings
             End If
         Next
 
@@ -182,43 +182,43 @@ Public NotInheritable Class MediumHelper
         End If
 
         Dim Doc = PdfReader.Open(stream, PdfDocumentOpenMode.ReadOnly)
-        Dim cnt As Integer = 0
+        Dim imageCount As Integer = 0
 
 
         ' Images are counted in page order, then in XObject dictionary order. An image
         ' referenced by two pages is counted twice. Only resources set directly on the page
         ' are read, and images inside form XObjects are not counted.
-        For Each itm In Doc.Pages
+        For Each page In Doc.Pages
 
-            Dim r = itm.Elements.GetDictionary("/Resources")
+            Dim resources = page.Elements.GetDictionary("/Resources")
 
-            If r IsNot Nothing Then
+            If resources IsNot Nothing Then
 
-                Dim o = r.Elements.GetDictionary("/XObject")
+                Dim xObjects = resources.Elements.GetDictionary("/XObject")
 
-                If o IsNot Nothing Then
+                If xObjects IsNot Nothing Then
 
-                    For Each x In o.Elements.Values
+                    For Each item In xObjects.Elements.Values
 
                         ' Only indirect references are followed; direct dictionaries in the
                         ' XObject table are skipped.
-                        Dim key = TryCast(x, PdfSharp.Pdf.Advanced.PdfReference)
+                        Dim reference = TryCast(item, PdfSharp.Pdf.Advanced.PdfReference)
 
-                        If key IsNot Nothing Then
+                        If reference IsNot Nothing Then
 
-                            Dim val = TryCast(key.Value, PdfSharp.Pdf.PdfDictionary)
+                            Dim xObject = TryCast(reference.Value, PdfSharp.Pdf.PdfDictionary)
 
-                            If val IsNot Nothing Then
+                            If xObject IsNot Nothing Then
 
-                                If val.Elements.GetString("/Subtype") = "/Image" Then
+                                If xObject.Elements.GetString("/Subtype") = "/Image" Then
 
-                                    If cnt = ImageIndex Then
-                                        Return DecodePdfImage(val)
+                                    If imageCount = ImageIndex Then
+                                        Return DecodePdfImage(xObject)
                                     End If
 
                                     ' Only image XObjects advance the count, so other XObjects
                                     ' do not shift the index.
-                                    cnt += 1
+                                    imageCount += 1
 
                                 End If
 
