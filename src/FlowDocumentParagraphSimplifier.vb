@@ -13,14 +13,14 @@ Public Class FlowDocumentParagraphSimplifier
     If Me.FlowDocument IsNot Nothing Then
 
       ' Only top-level elements are visited here; SimplifyParagraph recurses into their children.
-      Dim paragraphs = Me.FlowDocument.Where(Function(m) TypeTest.IsElement(m.GetType)).ToList
-      paragraphs.ForEach(Sub(m) SimplifyParagraph(m))
+      Dim elements = Me.FlowDocument.Where(Function(m) TypeTest.IsElement(m.GetType)).ToList
+      elements.ForEach(Sub(m) SimplifyParagraph(m))
 
     End If
 
   End Sub
 
-  Private Function IsEndOfSentence(value As String) As String
+  Private Function IsEndOfSentence(value As String) As Boolean
 
     ' Appending to String.Empty turns Nothing into an empty string before the string calls.
     value = String.Empty + value
@@ -35,7 +35,7 @@ Public Class FlowDocumentParagraphSimplifier
 
   End Function
 
-  Private Function EndsWithSpace(value As String) As String
+  Private Function EndsWithSpace(value As String) As Boolean
 
     value = String.Empty + value
 
@@ -51,8 +51,8 @@ Public Class FlowDocumentParagraphSimplifier
     ' merges them.
     If element.Any Then
 
-      Dim paragraphs = element.ToList
-      paragraphs.ForEach(Sub(m) SimplifyParagraph(m))
+      Dim childElements = element.ToList
+      childElements.ForEach(Sub(m) SimplifyParagraph(m))
 
     End If
 
@@ -62,24 +62,24 @@ Public Class FlowDocumentParagraphSimplifier
     ' Nothing becomes an empty string so the text checks below can run.
     paragraph.InnerText = String.Empty + paragraph.InnerText
 
-    Dim d = paragraph.ToList
+    Dim children = paragraph.ToList
     paragraph.Clear()
 
     ' Only the leading run of childless paragraphs is merged. The first child that is not one
     ' stops the merge, so the order of the remaining children is kept.
-    While d.Any AndAlso
-        TypeTest.IsElementParagraph(d(0).GetType) AndAlso
-        Not d(0).Any
+    While children.Any AndAlso
+        TypeTest.IsElementParagraph(children(0).GetType) AndAlso
+        Not children(0).Any
 
-      Dim p As IElementParagraph = d(0)
-      Dim value As String = String.Empty + p.InnerText
+      Dim child As IElementParagraph = children(0)
+      Dim value As String = String.Empty + child.InnerText
       value = value.TrimEnd
 
       ' A child is merged only if it has no StyleID or the same StyleID as the parent. A child
       ' with a different style ends the merge.
-      If String.IsNullOrWhiteSpace(p.StyleID) OrElse
-         String.Equals(paragraph.StyleID, p.StyleID) Then
-        d.RemoveAt(0)
+      If String.IsNullOrWhiteSpace(child.StyleID) OrElse
+         String.Equals(paragraph.StyleID, child.StyleID) Then
+        children.RemoveAt(0)
 
         If String.IsNullOrWhiteSpace(paragraph.InnerText) Then
           paragraph.InnerText = value
@@ -88,7 +88,7 @@ Public Class FlowDocumentParagraphSimplifier
           ' World", while "Hello" plus "World" gives "Hello World".
           paragraph.InnerText = paragraph.InnerText.TrimEnd + "  " + value
         ElseIf EndsWithSpace(paragraph.InnerText) Then
-          paragraph.InnerText = paragraph.InnerText + String.Empty + value
+          paragraph.InnerText = paragraph.InnerText + value
         Else
           paragraph.InnerText = paragraph.InnerText + " " + value
         End If
@@ -102,7 +102,7 @@ Public Class FlowDocumentParagraphSimplifier
     End While
 
     ' Children that were not merged are re-added after the merged text, in their original order.
-    d.ForEach(Sub(e) paragraph.Add(e))
+    children.ForEach(Sub(e) paragraph.Add(e))
 
   End Sub
 
