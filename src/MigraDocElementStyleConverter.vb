@@ -77,45 +77,41 @@ Public Class MigraDocElementStyleConverter
 
 
     Public Shared Sub CopyBorderStyleFrom(ByVal Borders As MigraDoc.DocumentObjectModel.Borders, ByVal SourceStyle As IElementStyle)
-        Dim _Borders As MigraDoc.DocumentObjectModel.Borders = Borders
-        Dim ElementStyle As IElementStyle = SourceStyle
-
-
-        If _Borders IsNot Nothing AndAlso ElementStyle IsNot Nothing Then
+        If Borders IsNot Nothing AndAlso SourceStyle IsNot Nothing Then
             ' Each side is set on its own, and all sides share one BorderColor. A width of
             ' zero or less clears that side's width and colour rather than keeping an
             ' inherited value.
-            If ElementStyle.LeftBorder > 0 Then
+            If SourceStyle.LeftBorder > 0 Then
                 ' The plain Double constructor of Unit takes the value in points.
-                _Borders.Left.Width = New MigraDoc.DocumentObjectModel.Unit(ElementStyle.LeftBorder)
-                _Borders.Left.Color = ElementStyle.BorderColor.ToMigraDocColor()
+                Borders.Left.Width = New MigraDoc.DocumentObjectModel.Unit(SourceStyle.LeftBorder)
+                Borders.Left.Color = SourceStyle.BorderColor.ToMigraDocColor()
             Else
-                _Borders.Left.Width = New MigraDoc.DocumentObjectModel.Unit()
-                _Borders.Left.Color = Color.Empty.ToMigraDocColor()
+                Borders.Left.Width = New MigraDoc.DocumentObjectModel.Unit()
+                Borders.Left.Color = Color.Empty.ToMigraDocColor()
             End If
 
-            If ElementStyle.TopBorder > 0 Then
-                _Borders.Top.Width = New MigraDoc.DocumentObjectModel.Unit(ElementStyle.TopBorder)
-                _Borders.Top.Color = ElementStyle.BorderColor.ToMigraDocColor()
+            If SourceStyle.TopBorder > 0 Then
+                Borders.Top.Width = New MigraDoc.DocumentObjectModel.Unit(SourceStyle.TopBorder)
+                Borders.Top.Color = SourceStyle.BorderColor.ToMigraDocColor()
             Else
-                _Borders.Top.Width = New MigraDoc.DocumentObjectModel.Unit()
-                _Borders.Top.Color = Color.Empty.ToMigraDocColor()
+                Borders.Top.Width = New MigraDoc.DocumentObjectModel.Unit()
+                Borders.Top.Color = Color.Empty.ToMigraDocColor()
             End If
 
-            If ElementStyle.RightBorder > 0 Then
-                _Borders.Right.Width = New MigraDoc.DocumentObjectModel.Unit(ElementStyle.RightBorder)
-                _Borders.Right.Color = ElementStyle.BorderColor.ToMigraDocColor()
+            If SourceStyle.RightBorder > 0 Then
+                Borders.Right.Width = New MigraDoc.DocumentObjectModel.Unit(SourceStyle.RightBorder)
+                Borders.Right.Color = SourceStyle.BorderColor.ToMigraDocColor()
             Else
-                _Borders.Right.Width = New MigraDoc.DocumentObjectModel.Unit()
-                _Borders.Right.Color = Color.Empty.ToMigraDocColor()
+                Borders.Right.Width = New MigraDoc.DocumentObjectModel.Unit()
+                Borders.Right.Color = Color.Empty.ToMigraDocColor()
             End If
 
-            If ElementStyle.BottomBorder > 0 Then
-                _Borders.Bottom.Width = New MigraDoc.DocumentObjectModel.Unit(ElementStyle.BottomBorder)
-                _Borders.Bottom.Color = ElementStyle.BorderColor.ToMigraDocColor()
+            If SourceStyle.BottomBorder > 0 Then
+                Borders.Bottom.Width = New MigraDoc.DocumentObjectModel.Unit(SourceStyle.BottomBorder)
+                Borders.Bottom.Color = SourceStyle.BorderColor.ToMigraDocColor()
             Else
-                _Borders.Bottom.Width = New MigraDoc.DocumentObjectModel.Unit()
-                _Borders.Bottom.Color = Color.Empty.ToMigraDocColor()
+                Borders.Bottom.Width = New MigraDoc.DocumentObjectModel.Unit()
+                Borders.Bottom.Color = Color.Empty.ToMigraDocColor()
             End If
 
         End If
@@ -130,34 +126,31 @@ Public Class MigraDocElementStyleConverter
 
 
     Public Shared Sub CopyMarginStyleFrom(ByVal ParagraphFormat As MigraDoc.DocumentObjectModel.ParagraphFormat, ByVal SourceStyle As IElementStyle)
-        Dim _ParagraphFormat As MigraDoc.DocumentObjectModel.ParagraphFormat = ParagraphFormat
-        Dim ElementStyle As IElementStyle = SourceStyle
-
-        If _ParagraphFormat IsNot Nothing AndAlso ElementStyle IsNot Nothing Then
+        If ParagraphFormat IsNot Nothing AndAlso SourceStyle IsNot Nothing Then
             ' Left and right margins become indents, and top and bottom margins become space
             ' before and after. A value of zero or less resets the setting to an empty unit.
-            If ElementStyle.LeftMargin > 0 Then
-                _ParagraphFormat.LeftIndent = New MigraDoc.DocumentObjectModel.Unit(ElementStyle.LeftMargin)
+            If SourceStyle.LeftMargin > 0 Then
+                ParagraphFormat.LeftIndent = New MigraDoc.DocumentObjectModel.Unit(SourceStyle.LeftMargin)
             Else
-                _ParagraphFormat.LeftIndent = New MigraDoc.DocumentObjectModel.Unit()
+                ParagraphFormat.LeftIndent = New MigraDoc.DocumentObjectModel.Unit()
             End If
 
-            If ElementStyle.TopMargin > 0 Then
-                _ParagraphFormat.SpaceBefore = New MigraDoc.DocumentObjectModel.Unit(ElementStyle.TopMargin)
+            If SourceStyle.TopMargin > 0 Then
+                ParagraphFormat.SpaceBefore = New MigraDoc.DocumentObjectModel.Unit(SourceStyle.TopMargin)
             Else
-                _ParagraphFormat.SpaceBefore = New MigraDoc.DocumentObjectModel.Unit()
+                ParagraphFormat.SpaceBefore = New MigraDoc.DocumentObjectModel.Unit()
             End If
 
-            If ElementStyle.RightMargin > 0 Then
-                _ParagraphFormat.RightIndent = New MigraDoc.DocumentObjectModel.Unit(ElementStyle.RightMargin)
+            If SourceStyle.RightMargin > 0 Then
+                ParagraphFormat.RightIndent = New MigraDoc.DocumentObjectModel.Unit(SourceStyle.RightMargin)
             Else
-                _ParagraphFormat.RightIndent = New MigraDoc.DocumentObjectModel.Unit()
+                ParagraphFormat.RightIndent = New MigraDoc.DocumentObjectModel.Unit()
             End If
 
-            If ElementStyle.BottomMargin > 0 Then
-                _ParagraphFormat.SpaceAfter = New MigraDoc.DocumentObjectModel.Unit(ElementStyle.BottomMargin)
+            If SourceStyle.BottomMargin > 0 Then
+                ParagraphFormat.SpaceAfter = New MigraDoc.DocumentObjectModel.Unit(SourceStyle.BottomMargin)
             Else
-                _ParagraphFormat.SpaceAfter = New MigraDoc.DocumentObjectModel.Unit()
+                ParagraphFormat.SpaceAfter = New MigraDoc.DocumentObjectModel.Unit()
             End If
         End If
 
@@ -224,35 +217,32 @@ Public Class MigraDocElementStyleConverter
     End Sub
 
     Public Shared Sub CopyPaddingStyleFrom(ByVal Borders As MigraDoc.DocumentObjectModel.Borders, ByVal SourceStyle As IElementStyle)
-        Dim _Borders As MigraDoc.DocumentObjectModel.Borders = Borders
-        Dim ElementStyle As IElementStyle = SourceStyle
-
-        If _Borders IsNot Nothing AndAlso ElementStyle IsNot Nothing Then
+        If Borders IsNot Nothing AndAlso SourceStyle IsNot Nothing Then
 
             ' Padding is expressed as the distance between the paragraph text and its borders.
             ' A value of zero or less resets it to an empty unit.
-            If ElementStyle.LeftPadding > 0 Then
-                _Borders.DistanceFromLeft = New MigraDoc.DocumentObjectModel.Unit(ElementStyle.LeftPadding)
+            If SourceStyle.LeftPadding > 0 Then
+                Borders.DistanceFromLeft = New MigraDoc.DocumentObjectModel.Unit(SourceStyle.LeftPadding)
             Else
-                _Borders.DistanceFromLeft = New MigraDoc.DocumentObjectModel.Unit()
+                Borders.DistanceFromLeft = New MigraDoc.DocumentObjectModel.Unit()
             End If
 
-            If ElementStyle.TopPadding > 0 Then
-                _Borders.DistanceFromTop = New MigraDoc.DocumentObjectModel.Unit(ElementStyle.TopPadding)
+            If SourceStyle.TopPadding > 0 Then
+                Borders.DistanceFromTop = New MigraDoc.DocumentObjectModel.Unit(SourceStyle.TopPadding)
             Else
-                _Borders.DistanceFromTop = New MigraDoc.DocumentObjectModel.Unit()
+                Borders.DistanceFromTop = New MigraDoc.DocumentObjectModel.Unit()
             End If
 
-            If ElementStyle.RightPadding > 0 Then
-                _Borders.DistanceFromRight = New MigraDoc.DocumentObjectModel.Unit(ElementStyle.RightPadding)
+            If SourceStyle.RightPadding > 0 Then
+                Borders.DistanceFromRight = New MigraDoc.DocumentObjectModel.Unit(SourceStyle.RightPadding)
             Else
-                _Borders.DistanceFromRight = New MigraDoc.DocumentObjectModel.Unit()
+                Borders.DistanceFromRight = New MigraDoc.DocumentObjectModel.Unit()
             End If
 
-            If ElementStyle.BottomPadding > 0 Then
-                _Borders.DistanceFromBottom = New MigraDoc.DocumentObjectModel.Unit(ElementStyle.BottomPadding)
+            If SourceStyle.BottomPadding > 0 Then
+                Borders.DistanceFromBottom = New MigraDoc.DocumentObjectModel.Unit(SourceStyle.BottomPadding)
             Else
-                _Borders.DistanceFromBottom = New MigraDoc.DocumentObjectModel.Unit()
+                Borders.DistanceFromBottom = New MigraDoc.DocumentObjectModel.Unit()
             End If
         End If
 
