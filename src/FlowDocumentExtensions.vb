@@ -419,26 +419,26 @@ Public Module FlowDocumentExtensions
   Private Function GetHeaderStyleIDs(flowDocument As IFlowDocument,
                                               Optional IsFirstPageOnlyElement As Boolean? = Nothing) As List(Of String)
 
-    Dim elements = New List(Of String)
+    Dim styleIDs = New List(Of String)
 
     Dim styles = flowDocument.GetStyleElements()
 
     ' Nothing means every header style, whatever its first-page-only flag. True or False keeps
     ' only styles whose flag matches.
     If Not IsFirstPageOnlyElement.HasValue Then
-      elements = styles.
+      styleIDs = styles.
         Where(Function(s) s.IsHeaderElement).
         Select(Function(s) s.ID).
         ToList
     Else
-      elements = styles.
+      styleIDs = styles.
         Where(Function(s) s.IsHeaderElement AndAlso
          s.IsFirstPageOnlyElement = IsFirstPageOnlyElement).
         Select(Function(s) s.ID).
         ToList
     End If
 
-    Return elements
+    Return styleIDs
 
   End Function
 
@@ -446,26 +446,26 @@ Public Module FlowDocumentExtensions
   Private Function GetFooterStyleIDs(flowDocument As IFlowDocument,
                                               Optional IsFirstPageOnlyElement As Boolean? = Nothing) As List(Of String)
 
-    Dim elements = New List(Of String)
+    Dim styleIDs = New List(Of String)
 
     Dim styles = flowDocument.GetStyleElements()
 
     ' Nothing means every footer style, whatever its first-page-only flag. True or False keeps
     ' only styles whose flag matches.
     If Not IsFirstPageOnlyElement.HasValue Then
-      elements = styles.
+      styleIDs = styles.
         Where(Function(s) s.IsFooterElement).
         Select(Function(s) s.ID).
         ToList
     Else
-      elements = styles.
+      styleIDs = styles.
         Where(Function(s) s.IsFooterElement AndAlso
          s.IsFirstPageOnlyElement = IsFirstPageOnlyElement).
         Select(Function(s) s.ID).
         ToList
     End If
 
-    Return elements
+    Return styleIDs
 
   End Function
 
@@ -485,7 +485,6 @@ Public Module FlowDocumentExtensions
         Where(Function(e) Not TypeTest.IsElementStyle(e.GetType) AndAlso
           headerStyleIDs.Contains(e.StyleID)
           ).
-        Select(Function(e) e).
         ToList
 
     End If
@@ -510,7 +509,6 @@ Public Module FlowDocumentExtensions
         Where(Function(e) Not TypeTest.IsElementStyle(e.GetType) AndAlso
           footerStyleIDs.Contains(e.StyleID)
           ).
-        Select(Function(e) e).
         ToList
 
     End If
@@ -540,7 +538,6 @@ Public Module FlowDocumentExtensions
            Not footerStyleIDs.Contains(e.StyleID) AndAlso
            Not headerStyleIDs.Contains(e.StyleID))
           ).
-        Select(Function(e) e).
         ToList
 
     End If

@@ -36,7 +36,7 @@ Public Class FlowDocumentStyleSimplifier
             ' This is captured before Clear and keeps the original order. Items that are neither
             ' elements nor page styles are not carried over. Styles come back only through the
             ' Styles list.
-            Dim Temp As List(Of IElementBase) = (From e In FlowDocument
+            Dim Content As List(Of IElementBase) = (From e In FlowDocument
                                                      Where TypeTest.IsElement(e.GetType) OrElse _
                                                          TypeTest.IsElementPageStyle(e.GetType)
                                                      Select e).ToList
@@ -48,8 +48,8 @@ Public Class FlowDocumentStyleSimplifier
                     FlowDocument.Add(Style)
                 Next
             End If
-            If Temp.Any Then
-                For Each Item As IElementBase In Temp
+            If Content.Any Then
+                For Each Item As IElementBase In Content
                     ' A page style missing from PageStyles is dropped. An element is always kept.
                     If (TypeTest.IsElement(Item.GetType)) OrElse (PageStyles.Contains(Item)) Then
                         FlowDocument.Add(Item)
