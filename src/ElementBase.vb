@@ -49,10 +49,8 @@
     End Sub
 
     Public Function GetEnumerator() As IEnumerator(Of IElementBase) Implements IEnumerable(Of IElementBase).GetEnumerator
-        Dim ReturnValue As IEnumerator(Of IElementBase)
         ' Duplicates are kept in the list but yielded only once here, by default equality.
-        ReturnValue = Items.Distinct.GetEnumerator
-        Return ReturnValue
+        Return Items.Distinct.GetEnumerator
     End Function
 
     Public Function GetEnumerator1() As IEnumerator Implements IEnumerable.GetEnumerator

@@ -47,7 +47,7 @@ Public Module ElementTableCellExtensions
     ''' </summary>
     <Extension()>
     Public Function AddTab(element As IElementTableCell, StyleID As String) As ElementParagraph
-        Return AddParagraph(element, StyleID, System.Convert.ToString(vbTab))
+        Return AddParagraph(element, StyleID, vbTab)
     End Function
 
     <Extension()>

@@ -39,15 +39,14 @@ Public Module ElementTableExtensions
     End Function
 
     ''' <summary>
-    ''' Counts only direct children that pass the column test. A null table gives 0, since Nothing
-    ''' converts to 0 for an Integer.
+    ''' Counts only direct children that pass the column test; a null table gives 0.
     ''' </summary>
     <Extension()>
     Public Function ColumnCount(table As IElementTable) As Integer
         If table IsNot Nothing Then
             Return (From m In table Where TypeTest.IsElementTableColumn(m.GetType)).Count
         End If
-        Return Nothing
+        Return 0
     End Function
 
     ''' <summary>
@@ -58,7 +57,7 @@ Public Module ElementTableExtensions
         If table IsNot Nothing Then
             Return (From m In table Where TypeTest.IsElementTableRow(m.GetType)).Count
         End If
-        Return Nothing
+        Return 0
     End Function
 
 End Module

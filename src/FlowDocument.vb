@@ -45,7 +45,7 @@ Public Class FlowDocument
                     ' A page break is kept only once the document holds an element that passes
                     ' TypeTest.IsElement. Otherwise it is dropped but still counted as added, so
                     ' it does not make the result False.
-                    If GetType(IElementPageBreak).IsAssignableFrom(Element.GetType) Then
+                    If TypeTest.IsElementPageBreak(Element.GetType) Then
                         If Me.Elements.Any(Function(m) TypeTest.IsElement(m.GetType)) Then
                             Me.Elements.Add(Element)
                         End If
