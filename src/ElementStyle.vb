@@ -97,8 +97,8 @@ Public Class ElementStyle
                 bw.Flush()
                 ms.Seek(0, IO.SeekOrigin.Begin)
 
-                Using cypro As New System.Security.Cryptography.MD5CryptoServiceProvider
-                    Return Convert.ToBase64String(cypro.ComputeHash(ms))
+                Using md5 As New System.Security.Cryptography.MD5CryptoServiceProvider
+                    Return Convert.ToBase64String(md5.ComputeHash(ms))
                 End Using
 
             End Using
