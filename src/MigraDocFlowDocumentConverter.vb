@@ -274,7 +274,7 @@ Public Class MigraDocFlowDocumentConverter
 		' Only table-cell elements are placed. Anything else under a row is ignored here.
 		If (Not TypeTest.IsElementTableCell(source.GetType())) Then Return
 
-		Dim obj As IElementTableCell = CType(source, IElementTableCell)
+		Dim sourceCell As IElementTableCell = CType(source, IElementTableCell)
 
 		Dim parentRow As Row = CType(parent, Row)
 		' Cells here are picked by position, not appended, so the row's table must already
@@ -284,9 +284,9 @@ Public Class MigraDocFlowDocumentConverter
 		element.Style = source.StyleID
 		' A ColumnSpan that is missing or 1 or less means no merge. A span of n merges the n -
 		' 1 cells to its right.
-		element.MergeRight = If(If(obj.ColumnSpan, 0) > 1, obj.ColumnSpan.Value - 1, 0)
+		element.MergeRight = If(If(sourceCell.ColumnSpan, 0) > 1, sourceCell.ColumnSpan.Value - 1, 0)
 		' RowSpan works the same way downward: a span of n gives MergeDown n - 1.
-		element.MergeDown = If(If(obj.RowSpan, 0) > 1, obj.RowSpan.Value - 1, 0)
+		element.MergeDown = If(If(sourceCell.RowSpan, 0) > 1, sourceCell.RowSpan.Value - 1, 0)
 
 		CopyValuesFrom(element, source, styles)
 		' Skip the cells a horizontal span covers. With ColumnSpan 3, MergeRight is 2 and the
