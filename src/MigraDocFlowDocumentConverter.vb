@@ -233,8 +233,7 @@ Public Class MigraDocFlowDocumentConverter
 
 		' The children are copied into a list first. The elements are then converted in order,
 		' one by one.
-		Dim children = CType(source, IEnumerable(Of IElementBase))
-		AddElements(parent, children.ToList(), styles)
+		AddElements(parent, source.ToList(), styles)
 	End Sub
 	Private Sub AddElements(ByVal parent As DocumentObject,
 							ByVal elements As List(Of IElementBase),
